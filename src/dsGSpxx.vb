@@ -1,0 +1,3 @@
+Public Class dsGSpxx
+    Inherits DataSet
+End Class

@@ -1,0 +1,3 @@
+Public Class dsGSpxxClick
+    Inherits DataSet
+End Class

@@ -1,0 +1,3 @@
+Public Class dsGSpxxLbtj
+    Inherits DataSet
+End Class
