@@ -218,6 +218,8 @@ Public Class clsTGSpxx
                     rowVwSpxx = dsVwSpxxRemote.VW_SPXX.NewRow
                     rowVwSpxx.操作ID = rowLocalSpxxRow.Item("操作ID")
                     rowVwSpxx.操作员 = rowLocalSpxxRow.Item("操作员")
+                    rowVwSpxx.商品名称 = rowLocalSpxxRow.Item("商品名称")
+                    rowVwSpxx.商品条码 = rowLocalSpxxRow.Item("商品条码")
                     If Not IsDBNull(rowLocalSpxxRow.Item("所属类别")) Then
                         rowVwSpxx.所属类别 = rowLocalSpxxRow.Item("所属类别")
                     Else
