@@ -33,3 +33,5 @@ begin
   delete from LOCALSPTM;
 end//
 delimiter ;
+-- the category dictionary's first entries
+insert ignore into DICT_SPLB values (10,'饮料'),(1001,'果汁'),(100101,'苹果汁'),(1002,'水'),(20,'食品');
