@@ -264,8 +264,8 @@ Public Class clsTGSpxx
             strSpxxSql = strSpxxSql & " group by 所属类别 order by 所属类别"
         End If
         dsIn.Merge(srvRemote.GetDataSet(strSpxxSql, "VW_SPXX"))
-        Dim PrimaryKeyColumns(1) As DataColumn
-        PrimaryKeyColumns(0) = dsIn.Tables("VW_SPXX").Columns("操作ID")
+        Dim PrimaryKeyColumns(0) As DataColumn
+        PrimaryKeyColumns(0) = dsIn.Tables("VW_SPXX").Columns("所属类别")
         dsIn.Tables("VW_SPXX").PrimaryKey = PrimaryKeyColumns
         Return dsIn
 
@@ -274,7 +274,10 @@ Public Class clsTGSpxx
     Public Function GetRemoteSpxxCount(ByVal strWhere As String) As Integer
         Dim tableName As String = "VW_SPXX"
         Dim ds As New DataSet
-        Dim sqlString As String = "select count(1) from " & tableName & " where " & strWhere
+        Dim sqlString As String = "select count(1) from " & tableName
+        If strWhere.Length > 0 Then
+            sqlString = sqlString & " where " & strWhere
+        End If
         Try
             If IsNothing(srvRemote) Then Return 0
             ds.Merge(srvRemote.GetDataSet(sqlString, tableName))
@@ -317,30 +320,30 @@ Public Class clsTGSpxx
             Else
                 rowSpxxRemote.商品条码 = rowLocalSpxxRow.Item("商品条码")
             End If
-            If rowLocalSpxxRow.Item("所属类别").Length > 6 Then
+            If rowLocalSpxxRow.Item("所属类别").ToString().Length > 6 Then
                 rowSpxxRemote.所属类别 = rowLocalSpxxRow.Item("所属类别").Substring(0, 6)
             Else
-                rowSpxxRemote.所属类别 = rowLocalSpxxRow.Item("所属类别")
+                rowSpxxRemote.所属类别 = rowLocalSpxxRow.Item("所属类别").ToString()
             End If
-            If rowLocalSpxxRow.Item("商品简码").Length > 10 Then
+            If rowLocalSpxxRow.Item("商品简码").ToString().Length > 10 Then
                 rowSpxxRemote.商品简码 = rowLocalSpxxRow.Item("商品简码").Substring(0, 10)
             Else
-                rowSpxxRemote.商品简码 = rowLocalSpxxRow.Item("商品简码")
+                rowSpxxRemote.商品简码 = rowLocalSpxxRow.Item("商品简码").ToString()
             End If
-            If rowLocalSpxxRow.Item("生产厂商").Length > 13 Then
+            If rowLocalSpxxRow.Item("生产厂商").ToString().Length > 13 Then
                 rowSpxxRemote.生产厂商 = rowLocalSpxxRow.Item("生产厂商").Substring(0, 13)
             Else
-                rowSpxxRemote.生产厂商 = rowLocalSpxxRow.Item("生产厂商")
+                rowSpxxRemote.生产厂商 = rowLocalSpxxRow.Item("生产厂商").ToString()
             End If
-            If rowLocalSpxxRow.Item("规格型号").Length > 13 Then
+            If rowLocalSpxxRow.Item("规格型号").ToString().Length > 13 Then
                 rowSpxxRemote.规格型号 = rowLocalSpxxRow.Item("规格型号").Substring(0, 13)
             Else
-                rowSpxxRemote.规格型号 = rowLocalSpxxRow.Item("规格型号")
+                rowSpxxRemote.规格型号 = rowLocalSpxxRow.Item("规格型号").ToString()
             End If
-            If rowLocalSpxxRow.Item("商品单位").Length > 13 Then
+            If rowLocalSpxxRow.Item("商品单位").ToString().Length > 13 Then
                 rowSpxxRemote.商品单位 = rowLocalSpxxRow.Item("商品单位").Substring(0, 13)
             Else
-                rowSpxxRemote.商品单位 = rowLocalSpxxRow.Item("商品单位")
+                rowSpxxRemote.商品单位 = rowLocalSpxxRow.Item("商品单位").ToString()
             End If
             rowSpxxRemote.操作员 = rowLocalSpxxRow.Item("操作员")
 

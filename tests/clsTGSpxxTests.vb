@@ -114,14 +114,16 @@ Public Class clsTGSpxxTests
     End Sub
 
     <Fact>
-    Public Sub CountsNothingWithEmptyFilter()
-        Assert.Equal(0, gspxx.GetRemoteSpxxCount(""))
+    Public Sub CountsAllWithEmptyFilter()
+        Assert.Equal(3, gspxx.GetRemoteSpxxCount(""))
     End Sub
 
     <Fact>
     Public Sub CountsProductsPerCategory()
-        Dim rowOut As DataRow = gspxx.GetRemoteSpxxSplbCount2(New DataSet, "").Tables("VW_SPXX").Rows.Cast(Of DataRow).Single()
-        Assert.Equal({"饮料", "1"}, {CStr(rowOut("所属类别")), CStr(rowOut("商品数"))})
+        Dim dsOut As DataSet = gspxx.GetRemoteSpxxSplbCount2(New DataSet, "")
+        srvRemote.ExecuteSQL("update SPXX set SPLB='饮料' where CZID=1")
+        Dim rowOut As DataRow = gspxx.GetRemoteSpxxSplbCount2(dsOut, "").Tables("VW_SPXX").Rows.Cast(Of DataRow).Single()
+        Assert.Equal({"饮料", "2"}, {CStr(rowOut("所属类别")), CStr(rowOut("商品数"))})
     End Sub
 
     <Fact>
@@ -175,6 +177,9 @@ Public Class clsTGSpxxTests
         Dim rowLocal As DataRow = tblLocal.Rows.Add(10D, 8D, "一二三四五六七八九十一二三四五六七八九十一二三四五", "69000000001234", "饮料", "YSW", "厂", "500ml", "瓶")
         Assert.Equal(1, gspxx.InsertRemoteSpxx2(rowLocal))
         Assert.Equal("一二三四五六七八九十一二三四五六七八九十一二三四|6900000000123|8", Scalar("select concat(SPMC,'|',SPTM,'|',CZY) from SPXX where CZID=10"))
+        rowLocal = tblLocal.Rows.Add(11D, 8D, "矿泉水", "6900000000110", DBNull.Value, DBNull.Value, "厂", "500ml", "瓶")
+        Assert.Equal(1, gspxx.InsertRemoteSpxx2(rowLocal))
+        Assert.Equal("瓶|8", Scalar("select concat(SPDW,'|',CZY) from SPXX where CZID=11"))
     End Sub
 
     <Fact>
