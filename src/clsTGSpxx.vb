@@ -109,7 +109,7 @@ Public Class clsTGSpxx
     End Function
     Public Function IsExistRemoteSpxxByBarCode(ByVal strBarcode As String) As Int16
         Dim strSql As String
-        Dim dsIn As New DataSet
+        Dim dsIn As DataSet
         strSql = "select 1 from SPXX where SPTM='" & SqlStr(strBarcode) & "'"
         dsIn = srvRemote.GetDataSet(strSql, "SPXX")
         If Not IsNothing(dsIn) Then
@@ -198,7 +198,6 @@ Public Class clsTGSpxx
         Dim dsVwSpxxRemote As New dsVwSpxx
         Try
             Dim rowVwSpxx As dsVwSpxx.VW_SPXXRow
-            rowVwSpxx = dsVwSpxxRemote.VW_SPXX.NewRow
             rowVwSpxx = GetLocalSpxxRowToRemote(rowSpxxIn, dsVwSpxxRemote)
             Return srvRemote.InsertRowData(rowVwSpxx, "")
         Catch ex As Exception
@@ -389,7 +388,7 @@ Public Class clsTGSpxx
     Public Function GetRemoteSpxxCount() As DataSet
         Dim strSql As String
         strSql = "select SPTM,NOCOUNTS from SPXXCOUNT where SPTM not in(select SPTM from SPXX) order by NOCOUNTS desc"
-        Dim dsIn As New DataSet
+        Dim dsIn As DataSet
         dsIn = srvRemote.GetDataSet(strSql, "SPXXCOUNT")
         Return dsIn
     End Function
@@ -412,13 +411,9 @@ Public Class clsTGSpxx
         Return dsGSpxxLbIn
     End Function
     Public Function getSplbIdFromSplb(ByVal dsGSplbSpxxIn As dsGSplbSpxx, ByVal strSplb As String) As String
-        Dim iSplbId As Integer
         Dim RowsSplb() As dsGSplbSpxx.VW_GSPLB_GSPXXRow = CType(dsGSplbSpxxIn.VW_GSPLB_GSPXX.Select("SPLB='" & SqlStr(strSplb) & "'"), dsGSplbSpxx.VW_GSPLB_GSPXXRow())
         If RowsSplb.Length > 0 Then
-            Dim rowSplb As dsGSplbSpxx.VW_GSPLB_GSPXXRow
-            rowSplb = RowsSplb(0)
-            iSplbId = rowSplb.SPLBID
-            Return iSplbId
+            Return RowsSplb(0).SPLBID
         Else
             Return 0
         End If
